@@ -108,6 +108,14 @@ Module TrialManager
     End Function
 
     ''' <summary>
+    ''' The registration check: True only when the code saved under "01" equals this machine's
+    ''' HardwareId encrypted with the salt prefix. Nothing in the project writes that code.
+    ''' </summary>
+    Public Function ein() As Boolean
+        Return GetSetting(SymmCrypto.e(My.Application.Info.AssemblyName & My.Application.Info.Version.Major.ToString, EncryptionKey), "position", "01", "") = SymmCrypto.e(CryptoSaltPrefix & HardwareId, EncryptionKey)
+    End Function
+
+    ''' <summary>
     ''' A stored value that is not a number throws at the Integer conversion.
     ''' </summary>
     Public Function CiteClickuri() As Integer

@@ -570,7 +570,7 @@ Public Class Form1
         t.preatirziu(dt)
 
         ' s9 is written only after t.preatirziu(dt) has run on the same row.
-        dt.Rows(0).Item("s9") = t.SymmCrypto.e(t.hs, t.chi)
+        dt.Rows(0).Item("s9") = t.SymmCrypto.e(t.HardwareId, t.EncryptionKey)
 
         ' The report is handed off before settings are saved and the end of the run is logged.
         GeneralFunctions.StartPublish(dt)
