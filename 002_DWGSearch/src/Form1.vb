@@ -102,7 +102,8 @@ Public Class Form1
         l.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
         dgvMain.Columns.Add(l)
 
-        Dim dataGridViewCellStyle1 As DataGridViewCellStyle = New DataGridViewCellStyle()
+        ' Starts from the grid's own style: Mono doesn't fill a blank font or colour from the grid.
+        Dim dataGridViewCellStyle1 As DataGridViewCellStyle = New DataGridViewCellStyle(dgvMain.DefaultCellStyle)
         dataGridViewCellStyle1.SelectionBackColor = System.Drawing.Color.SkyBlue
         dgvMain.DefaultCellStyle = dataGridViewCellStyle1
 

@@ -51,7 +51,7 @@ Public Class clsSQLite_Local
     ''' <summary>
     ''' Each non-blank criterion is a SQL LIKE pattern ('%' any run, '_' one character;
     ''' case-insensitive for ASCII in SQLite). All given criteria are combined with AND. The result
-    ''' has File Path and File Name, one column per given criterion, and FileID last.
+    ''' has File_Path and File_Name, one column per given criterion, and FileID last.
     ''' </summary>
     Public Function GetEntities(ByVal sTextInModelSpaceCriteria As String, ByVal sTextPaperSpaceCriteria As String, ByVal sTextInBlocksCriteria As String, ByVal sLayersCriteria As String,
                                 ByVal sBlockDefinitionsCriteria As String, ByVal sBlockReferencesCriteria As String, ByVal sFilePathCriteria As String, ByVal sFileNameCriteria As String) As DataTable
@@ -61,8 +61,8 @@ Public Class clsSQLite_Local
         Dim sInnerFromClause As String
 
         ' When every criterion is blank or whitespace, the full file list comes from GetAllRec.
-        ' Its columns differ from the filtered result: underscored names, Message, LastWriteTime,
-        ' Updt_Pers and no FileID. Callers must handle both shapes.
+        ' It has File_Path, File_Name and FileID as the filtered result does, and Message,
+        ' LastWriteTime and Updt_Pers in place of the criteria columns.
         If sTextInModelSpaceCriteria.Trim.Length = 0 AndAlso
                     sTextPaperSpaceCriteria.Trim.Length = 0 AndAlso
                     sTextInBlocksCriteria.Trim.Length = 0 AndAlso
@@ -146,8 +146,8 @@ Public Class clsSQLite_Local
             ' Each optional column ends in a comma, so the fixed FileID column must stay last to
             ' close the list. WHERE 1 = 1 lets every filter start with AND. Single quotes are
             ' doubled so a quote inside a pattern stays part of the string literal.
-            sSelect = " SELECT DISTINCT  tbFiles.File_Path AS [File Path], " &
-                                    " tbFiles.File_Name AS [File Name], " &
+            sSelect = " SELECT DISTINCT  tbFiles.File_Path AS [File_Path], " &
+                                    " tbFiles.File_Name AS [File_Name], " &
                                     IIf(sTextInModelSpaceCriteria.Trim.Length > 0, " tbTextItems.TextInModelSpace AS [Text in Model Space], ", "").ToString &
                                     IIf(sTextPaperSpaceCriteria.Trim.Length > 0, " tbTextItems.TextInPaperSpace as [Text in Paper Space], ", "").ToString &
                                     IIf(sTextInBlocksCriteria.Trim.Length > 0, " tbTextItems.TextInBlocks as [Text in Blocks], ", "").ToString &
@@ -180,7 +180,8 @@ Public Class clsSQLite_Local
                                 " tbFiles.File_Name AS [File_Name], " &
                                 " tbFiles.Message, " &
                                     " tbFiles.LastWriteTime, " &
-                                    " tbFiles.Updt_Pers " &
+                                    " tbFiles.Updt_Pers, " &
+                                    " tbFiles.FileID " &
                                     " FROM  tbFiles "
 
         Return GetDataTable(sSelect)
@@ -208,7 +209,7 @@ Public Class clsSQLite_Local
         sSQL = "DELETE FROM tbFiles WHERE tbFiles.FileID = " & sValue & ";"
         ExecuteNonQuery(sSQL)
 
-        sSQL = "DELETE FROM dtLayers WHERE dtLayers.FileID = " & sValue & ";"
+        sSQL = "DELETE FROM tbLayers WHERE tbLayers.FileID = " & sValue & ";"
         ExecuteNonQuery(sSQL)
 
     End Sub
