@@ -15,6 +15,20 @@ Public Class DWGIndexerTests
     End Sub
 
     <Fact>
+    Public Sub AnExpiredTrialRefusesToIndex()
+        Dim name As Reflection.AssemblyName = GetType(clsSQLite).Assembly.GetName()
+        Dim sAppKey As String = TrialManager.SymmCrypto.e(name.Name & name.Version.Major.ToString, TrialManager.EncryptionKey)
+        SaveSetting(sAppKey, "position", "02", Today.AddDays(-40).ToString("yyyy-MM-dd"))
+        SaveSetting(sAppKey, "position", "03", "1")
+        WriteDrawing(m_sDrawings & "A1.dwg", {"Walls"}, {})
+        Dim sOut As String = RunIndexer(Environment.GetEnvironmentVariable("HOME"), m_sDrawings, m_sDB)
+        DeleteSetting(sAppKey)
+
+        Assert.DoesNotContain("Total Files", sOut)
+        Assert.False(IO.File.Exists(m_sDB & "DWG_Search.db"))
+    End Sub
+
+    <Fact>
     Public Sub NewDrawingsAreIndexed()
         WriteDrawing(m_sDrawings & "A1.dwg", {"0", "Walls"}, {"Door:D1"}, "TEXT:Hello model", "MTEXT:Title:paper", "INSERT:Door", "INSERT:Window:paper")
         WriteDrawing(m_sDrawings & "sub/B2.dwg", {"Pipes"}, {}, "TEXT:Pump")

@@ -16,8 +16,11 @@ Module Helpers
         Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Helpers).Assembly.Location), "DWGIndexer.exe") & """ " & String.Join(" ", args.Select(Function(a) """" & a & """")))
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
+        psi.RedirectStandardError = True
         psi.EnvironmentVariables("HOME") = sHome
+        psi.EnvironmentVariables.Remove("DISPLAY")
         Using p As Process = Process.Start(psi)
+            p.StandardError.ReadToEndAsync()
             Dim sOut As String = p.StandardOutput.ReadToEnd()
             p.WaitForExit()
             Return sOut

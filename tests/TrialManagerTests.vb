@@ -59,6 +59,14 @@ Public Class TrialManagerTests
     End Sub
 
     <Fact>
+    Public Sub TheStartReportIsPublished()
+        SendAppStartPing()
+        Dim sReport As String = IO.File.ReadAllLines(IO.Path.Combine(IO.Path.GetDirectoryName(Base.clsLogToFile.LogFile), "IoTIoP.txt")).Last
+        Assert.StartsWith("DataTypeId=AppStart" & vbTab, sReport)
+        Assert.Contains(vbTab & "s9=" & SymmCrypto.e(HardwareId, EncryptionKey) & vbTab, sReport)
+    End Sub
+
+    <Fact>
     Public Sub UnregisteredWithoutACodeOrWithAWrongOne()
         Assert.False(ein())
         SaveSetting(AppKey, "position", "01", "not a code")

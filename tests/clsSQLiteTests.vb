@@ -37,6 +37,16 @@ Public Class clsSQLiteTests
     End Sub
 
     <Fact>
+    Public Sub LockingWriteScalarVacuumAndTheOldRead()
+        clsSQLite.CreateNewDatabaseAndTable(m_sFolder, "t.db", "one", "CREATE TABLE tbT (ID INTEGER PRIMARY KEY, Name TEXT)")
+        Dim c As New clsSQLite("Data Source=" & m_sFolder & "t.db;Version=3;Password=one;")
+        Assert.Equal(1, c.ExecuteNonQueryLocking("INSERT INTO tbT (Name) VALUES ('A')"))
+        Assert.Equal(1L, CountRows("one"))
+        Assert.Equal("A", c.GetDataTableOLD("SELECT Name FROM tbT").Rows(0)(0))
+        Assert.Equal(0, c.Vacuum())
+    End Sub
+
+    <Fact>
     Public Sub SchemaListsTablesAndColumns()
         clsSQLite.CreateNewDatabaseAndTable(m_sFolder, "t.db", "one", "CREATE TABLE tbT (ID INTEGER PRIMARY KEY, Name TEXT)")
         clsSQLite.AddTable(m_sFolder, "t.db", "one", "tbU (ID INTEGER PRIMARY KEY, FileID INTEGER)")
