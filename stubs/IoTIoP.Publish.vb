@@ -37,7 +37,7 @@ Namespace Global.IoTIoP.Publish
                 Dim cpuinfo() As String = ReadFile("/proc/cpuinfo").Split(ChrW(10))
                 m_CpuID = String.Join(" ", cpuinfo.Where(Function(s) s.StartsWith("vendor_id") OrElse s.StartsWith("model name")).Take(2))
                 m_BiosID = ReadFile("/sys/class/dmi/id/bios_vendor") & ReadFile("/sys/class/dmi/id/bios_version") & ReadFile("/sys/class/dmi/id/bios_date")
-                m_DiskID = String.Join(" ", IO.Directory.GetDirectories("/sys/block").Select(Function(d) ReadFile(d & "/device/serial") & ReadFile(d & "/serial")))
+                m_DiskID = String.Join(" ", IO.Directory.GetDirectories("/sys/block").Select(Function(d) ReadFile(d & "/device/serial") & ReadFile(d & "/serial")).Where(Function(s) s <> ""))
                 Dim sSource As String = ""
                 If UseCpuID Then sSource &= m_CpuID
                 If UseUUID Then sSource &= ReadFile("/sys/class/dmi/id/product_uuid") & ReadFile("/etc/machine-id")
