@@ -46,9 +46,7 @@ Namespace Global.AutoCAD
                     End If
                 ElseIf iCode = 2 AndAlso sKind = "SECTION" Then
                     sSection = sValue
-                ElseIf iCode = 2 AndAlso TypeOf item Is AcadLayer Then
-                    item.Name = sValue
-                ElseIf iCode = 2 AndAlso TypeOf item Is AcadBlock Then
+                ElseIf iCode = 2 AndAlso (TypeOf item Is AcadLayer OrElse TypeOf item Is AcadBlock) Then
                     item.Name = sValue
                 ElseIf iCode = 2 AndAlso sKind = "INSERT" AndAlso item IsNot Nothing Then
                     item.EffectiveName = sValue
