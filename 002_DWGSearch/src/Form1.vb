@@ -122,6 +122,7 @@ Public Class Form1
             'Display options
             Dim fr As tfr = New tfr
             fr.ShowDialog()
+            fr.Dispose()
         Else
             btnr.Visible = False
         End If
@@ -157,6 +158,7 @@ Public Class Form1
         'Display options
         Dim fr As tfr = New tfr
         fr.ShowDialog()
+        fr.Dispose()
     End Sub
 
     Private Sub ShowSplash()
@@ -319,6 +321,7 @@ Public Class Form1
                 'Display options
                 Dim fr As tfr = New tfr
                 fr.ShowDialog()
+                fr.Dispose()
                 Exit Sub
             End If
         End If
