@@ -49,4 +49,15 @@ Public Class DWGSearchTests
         Next
         Assert.Equal({"A1.dwg", "B2.dwg"}, Query(m_sDB, "SELECT File_Name FROM tbFiles"))
     End Sub
+
+    <Fact>
+    Public Sub TheLayersAreCountedClearedPerFileAndEmptiedWithTheRest()
+        Dim sLayers As String = ""
+        m_cSQLite_Local.ReadTotals("", "", "", "", sLayers)
+        Assert.Equal("Total Layers:                          3", sLayers)
+        m_cSQLite_Local.DeleteEntitiesData(CInt(FileID("C3.dwg")))
+        Assert.Equal({"Walls", "Walls"}, Query(m_sDB, "SELECT Name FROM tbLayers"))
+        m_cSQLite_Local.DeleteAllExistingData()
+        Assert.Empty(Query(m_sDB, "SELECT Name FROM tbLayers"))
+    End Sub
 End Class

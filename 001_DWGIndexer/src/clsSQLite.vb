@@ -55,6 +55,7 @@ Public Class clsSQLite
             ' Returns True only once the new password has been applied. SQLite errors show a
             ' message and return False.
             sql_con.ChangePassword(sNewPassword)
+            sql_con.Close()
             Return True
         Catch ex As SQLite.SQLiteException
             sql_con.Close()
@@ -204,7 +205,7 @@ Public Class clsSQLite
             da.AcceptChangesDuringFill = False
             Return ds.Tables(0)
         Catch ex As Exception
-            clsError.FormatErrorText(ex, Command)
+            clsError.FormatErrorText(ex, sSQL)
 
             Return Nothing
         End Try

@@ -256,7 +256,7 @@ Public Class clsSQLite_Local
             sTextItems = "Total Text Items:                    " & lCount.ToString
         End If
 
-        sTableName = "dtLayers"
+        sTableName = "tbLayers"
         lCount = GetFilesCount(sTableName)
         If lCount < 0 Then
             MsgBox("Error executing query: Layers")
@@ -636,7 +636,7 @@ Public Class clsSQLite_Local
                " WHERE FileID = " & iFileID & " ;"
         ExecuteNonQuery(sSQL)
 
-        sSQL = "DELETE FROM dtLayers" & _
+        sSQL = "DELETE FROM tbLayers" & _
              " WHERE FileID = " & iFileID & " ;"
         ExecuteNonQuery(sSQL)
 
@@ -662,7 +662,7 @@ Public Class clsSQLite_Local
         sTableName = "tbTextItems"
         DeleteAllTableRows(sTableName)
 
-        sTableName = "dtLayers"
+        sTableName = "tbLayers"
         DeleteAllTableRows(sTableName)
 
     End Sub
