@@ -96,7 +96,6 @@ Public Class clsSQLite
 
         Try
             sql_con.Open() 'Open the connection to the database.
-            Dim aRestriction() = New String(0) {sTableName}
             ' see https://www.sqlite.org/c3ref/table_column_metadata.html for info on how to restrict
             Dim ColumnRestriction() = New String() {Nothing, Nothing, sTableName, Nothing}
             Dim DT As DataTable = sql_con.GetSchema("Columns", ColumnRestriction)
@@ -285,7 +284,7 @@ Public Class clsSQLite
                     Return ds.Tables(0)
                 Finally
                     If dbCommand IsNot Nothing Then
-                        CType(dbCommand, IDisposable).Dispose()
+                        dbCommand.Dispose()
                     End If
                 End Try
 
@@ -323,7 +322,7 @@ Public Class clsSQLite
                     nonQueryResults = dbCommand.ExecuteNonQuery
                 Finally
                     If dbCommand IsNot Nothing Then
-                        CType(dbCommand, IDisposable).Dispose()
+                        dbCommand.Dispose()
                     End If
                 End Try
                 Return nonQueryResults
