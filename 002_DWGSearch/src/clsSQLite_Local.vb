@@ -397,10 +397,8 @@ Public Class clsSQLite_Local
     ''' </summary>
     Public Function InsertBlockDefinitionsData(ByRef dtBlockDefinitionsThisFile As DataTable, ByVal lFileID As Long) As Boolean
 
-        Dim iLine As Integer = 0
         Dim sSQL As String
         Dim command As New SQLiteCommand
-        Dim adapter As New SQLiteDataAdapter
         InsertBlockDefinitionsData = True
 
         Dim con As New SQLiteConnection(m_sConnectionString)
@@ -414,7 +412,6 @@ Public Class clsSQLite_Local
 
         Try
             For Each Row As DataRow In dtBlockDefinitionsThisFile.Rows
-                iLine = iLine + 1
                 ' Insert the row into the Database
                 sSQL = " INSERT INTO " &
                         " tbBlock_Definitions " &
@@ -463,10 +460,8 @@ Public Class clsSQLite_Local
     ''' </summary>
     Public Function InsertBlockReferencesData(ByRef dtBlockReferencesThisFile As DataTable, ByVal lFileID As Long) As Boolean
 
-        Dim iLine As Integer = 0
         Dim sSQL As String
         Dim command As New SQLiteCommand
-        Dim adapter As New SQLiteDataAdapter
         InsertBlockReferencesData = True
 
         Dim con As New SQLiteConnection(m_sConnectionString)
@@ -480,7 +475,6 @@ Public Class clsSQLite_Local
 
         Try
             For Each Row As DataRow In dtBlockReferencesThisFile.Rows
-                iLine = iLine + 1
                 ' Insert the row into the Database
                 sSQL = " INSERT INTO " &
                         " tbBlock_References " &
@@ -526,10 +520,8 @@ Public Class clsSQLite_Local
     ''' </summary>
     Public Function InsertTextData(ByRef dtTextThisFile As DataTable, ByVal lFileID As Long) As Boolean
 
-        Dim iLine As Integer = 0
         Dim sSQL As String
         Dim command As New SQLiteCommand
-        Dim adapter As New SQLiteDataAdapter
         InsertTextData = True
 
         Dim con As New SQLiteConnection(m_sConnectionString)
@@ -543,7 +535,6 @@ Public Class clsSQLite_Local
 
         Try
             For Each Row As DataRow In dtTextThisFile.Rows
-                iLine = iLine + 1
                 ' Insert the row into the Database
                 sSQL = " INSERT INTO " &
                         " tbTextItems " &
