@@ -209,10 +209,8 @@ Public Class Form1
 
     Private Sub txtTextModelSpace_TextChanged(sender As Object, e As EventArgs) Handles txtTextModelSpace.TextChanged
 
-        Dim i = txtTextModelSpace.Text
-
         'check input valid
-        For Each c As Char In i
+        For Each c As Char In txtTextModelSpace.Text
             ' Warns about the first ' or [ only and leaves the text as typed. Because each change
             ' rescans the whole text, the warning repeats while the character remains.
             If (c = "'" Or c = "[") Then
@@ -223,10 +221,8 @@ Public Class Form1
     End Sub
 
     Private Sub txtTextPaperSpace_TextChanged(sender As Object, e As EventArgs) Handles txtTextPaperSpace.TextChanged
-        Dim i = txtTextPaperSpace.Text
-
         'check input valid
-        For Each c As Char In i
+        For Each c As Char In txtTextPaperSpace.Text
             If (c = "'" Or c = "[") Then
                 MsgBox("Invalid character: " & c)
                 Exit For
@@ -235,10 +231,8 @@ Public Class Form1
     End Sub
 
     Private Sub txtTextInBlocks_TextChanged(sender As Object, e As EventArgs) Handles txtTextInBlocks.TextChanged
-        Dim i = txtTextInBlocks.Text
-
         'check input valid
-        For Each c As Char In i
+        For Each c As Char In txtTextInBlocks.Text
             If (c = "'" Or c = "[") Then
                 MsgBox("Invalid character: " & c)
                 Exit For
@@ -247,10 +241,8 @@ Public Class Form1
     End Sub
 
     Private Sub txtLayers_TextChanged(sender As Object, e As EventArgs) Handles txtLayers.TextChanged
-        Dim i = txtLayers.Text
-
         'check input valid
-        For Each c As Char In i
+        For Each c As Char In txtLayers.Text
             If (c = "'" Or c = "[") Then
                 MsgBox("Invalid character: " & c)
                 Exit For
@@ -259,10 +251,8 @@ Public Class Form1
     End Sub
     Private Sub txtBlockDefinitions_TextChanged(sender As Object, e As EventArgs) Handles txtBlockDefinitions.TextChanged
 
-        Dim i = txtBlockDefinitions.Text
-
         'check input valid
-        For Each c As Char In i
+        For Each c As Char In txtBlockDefinitions.Text
             If (c = "'" Or c = "[") Then
                 MsgBox("Invalid character: " & c)
                 Exit For
@@ -272,10 +262,8 @@ Public Class Form1
     End Sub
 
     Private Sub txtBlockReferences_TextChanged(sender As Object, e As EventArgs) Handles txtBlockReferences.TextChanged
-        Dim i = txtBlockReferences.Text
-
         'check input valid
-        For Each c As Char In i
+        For Each c As Char In txtBlockReferences.Text
             If (c = "'" Or c = "[") Then
                 MsgBox("Invalid character: " & c)
                 Exit For
@@ -284,10 +272,8 @@ Public Class Form1
     End Sub
 
     Private Sub txtFilePath_TextChanged(sender As Object, e As EventArgs) Handles txtFilePath.TextChanged
-        Dim i = txtFilePath.Text
-
         'check input valid
-        For Each c As Char In i
+        For Each c As Char In txtFilePath.Text
             If (c = "'" Or c = "[") Then
                 MsgBox("Invalid character: " & c)
                 Exit For
@@ -296,10 +282,8 @@ Public Class Form1
     End Sub
 
     Private Sub txtFileName_TextChanged(sender As Object, e As EventArgs) Handles txtFileName.TextChanged
-        Dim i = txtFileName.Text
-
         'check input valid
-        For Each c As Char In i
+        For Each c As Char In txtFileName.Text
             If (c = "'" Or c = "[") Then
                 MsgBox("Invalid character: " & c)
                 Exit For
