@@ -4,7 +4,7 @@
 ''' </summary>
 Module modMain
     ''' <summary>The password of DWG_Search.db, the same as DWGSearch's Form1 uses.</summary>
-    Private Const f As String = "9RmcU"
+    Private Const Password As String = "9RmcU"
 
     <STAThread()>
     Public Sub Main(args As String())
@@ -22,13 +22,13 @@ Module modMain
 
         Dim sDBPath As String = IO.Path.GetFullPath(args(1)).TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(sDBPath)
-        clsSQLite.CreateNewDatabaseAndTable(sDBPath, "DWG_Search.db", f, "CREATE TABLE tbFiles (FileID INTEGER PRIMARY KEY, File_Path TEXT, File_Name TEXT, Message TEXT, LastWriteTime TEXT, Updt_Time TEXT, Updt_Pers INTEGER)")
-        clsSQLite.AddTable(sDBPath, "DWG_Search.db", f, "tbBlock_Definitions (ID INTEGER PRIMARY KEY, FileID INTEGER, Name TEXT, Updt_Time TEXT)")
-        clsSQLite.AddTable(sDBPath, "DWG_Search.db", f, "tbBlock_References (ID INTEGER PRIMARY KEY, FileID INTEGER, EffectiveName TEXT, Updt_Time TEXT)")
-        clsSQLite.AddTable(sDBPath, "DWG_Search.db", f, "tbTextItems (ID INTEGER PRIMARY KEY, FileID INTEGER, TextInModelSpace TEXT, TextInPaperSpace TEXT, TextInBlocks TEXT, Updt_Time TEXT)")
-        clsSQLite.AddTable(sDBPath, "DWG_Search.db", f, "tbLayers (ID INTEGER PRIMARY KEY, FileID INTEGER, Name TEXT, Updt_Time TEXT)")
+        clsSQLite.CreateNewDatabaseAndTable(sDBPath, "DWG_Search.db", Password, "CREATE TABLE tbFiles (FileID INTEGER PRIMARY KEY, File_Path TEXT, File_Name TEXT, Message TEXT, LastWriteTime TEXT, Updt_Time TEXT, Updt_Pers INTEGER)")
+        clsSQLite.AddTable(sDBPath, "DWG_Search.db", Password, "tbBlock_Definitions (ID INTEGER PRIMARY KEY, FileID INTEGER, Name TEXT, Updt_Time TEXT)")
+        clsSQLite.AddTable(sDBPath, "DWG_Search.db", Password, "tbBlock_References (ID INTEGER PRIMARY KEY, FileID INTEGER, EffectiveName TEXT, Updt_Time TEXT)")
+        clsSQLite.AddTable(sDBPath, "DWG_Search.db", Password, "tbTextItems (ID INTEGER PRIMARY KEY, FileID INTEGER, TextInModelSpace TEXT, TextInPaperSpace TEXT, TextInBlocks TEXT, Updt_Time TEXT)")
+        clsSQLite.AddTable(sDBPath, "DWG_Search.db", Password, "tbLayers (ID INTEGER PRIMARY KEY, FileID INTEGER, Name TEXT, Updt_Time TEXT)")
 
-        Dim cSQLite_Local As New clsSQLite_Local("Data Source=" & sDBPath & "DWG_Search.db;Version=3;Password=" & f & ";")
+        Dim cSQLite_Local As New clsSQLite_Local("Data Source=" & sDBPath & "DWG_Search.db;Version=3;Password=" & Password & ";")
         If args.Length > 2 AndAlso args(2).ToLower = "/new" Then cSQLite_Local.DeleteAllExistingData()
         cSQLite_Local.InitializeDataSets()
 

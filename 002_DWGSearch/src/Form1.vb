@@ -10,7 +10,7 @@ Public Class Form1
     ''' Password part of every connection string built in this form. All three builders must use
     ''' this same value.
     ''' </summary>
-    Private f As String = "9RmcU"
+    Private m_sPassword As String = "9RmcU"
     Private m_cSQLite_Local As clsSQLite_Local
 
     Public Sub New()
@@ -144,7 +144,7 @@ Public Class Form1
             m_cSQLite_Local = New clsSQLite_Local("Data Source=" _
        + txtDBPathAndFileName.Text _
        + ";Version=3;Password=" _
-       + f + ";New=False;Compress=True;")
+       + m_sPassword + ";New=False;Compress=True;")
 
             btnSearch_Click(Nothing, Nothing)
 
@@ -183,7 +183,7 @@ Public Class Form1
             m_cSQLite_Local = New clsSQLite_Local("Data Source=" _
                        + txtDBPathAndFileName.Text _
                        + ";Version=3;Password=" _
-                       + f + ";New=False;Compress=True;")
+                       + m_sPassword + ";New=False;Compress=True;")
 
         End If
 
@@ -329,7 +329,7 @@ Public Class Form1
             m_cSQLite_Local = New clsSQLite_Local("Data Source=" _
                        + txtDBPathAndFileName.Text _
                        + ";Version=3;Password=" _
-                       + f + ";New=False;Compress=True;")
+                       + m_sPassword + ";New=False;Compress=True;")
 
             ToolStripStatusLabel1.Text = "Please wait. Searching..."
             ToolStripStatusLabel1.ForeColor = Color.White
